@@ -15,6 +15,7 @@ Public Class Hypsometrie
     <CommandMethod("displayForm")> Public Sub displayForm()
 
         Dim myDouble As Double = 0
+        ReportForm_DetailedGeometry.Run()
 
     End Sub
 
