@@ -102,7 +102,11 @@ pvi 300 10"
     Public Sub HelpAsksTheHostForItsTopicAndDoneCloses()
         OpenDrawing()
         Using form As ReportForm_DetailedGeometry = ShowDialog()
-            Assert.Equal("Help: IDH_AECC_REPORTS_CREATE_INCREMENTAL_STATIONING_REPORT_PROFILES" & Environment.NewLine, Capture(Sub() form.Button_Help.PerformClick()))
+            Dim topic As String = "Help: IDH_AECC_REPORTS_CREATE_INCREMENTAL_STATIONING_REPORT_PROFILES" & Environment.NewLine
+            Assert.Equal(topic, Capture(Sub() form.Button_Help.PerformClick()))
+            ' F1 reaches the form as HelpRequested, which Mono's X11 driver never raises by itself.
+            Dim onHelpRequested As Reflection.MethodInfo = GetType(Control).GetMethod("OnHelpRequested", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Assert.Equal(topic, Capture(Sub() onHelpRequested.Invoke(form, {New HelpEventArgs(Nothing)})))
             form.Button_Done.PerformClick()
             Assert.True(form.IsDisposed)
         End Using
