@@ -293,7 +293,7 @@ Namespace Autodesk.AECC.Interop.Land
         End Function
 
         ''' <summary>The radius at a station: the arc's, or Double.MaxValue on a tangent.</summary>
-        Default Public ReadOnly Property Radius(station As Double) As Double
+        Public ReadOnly Property Radius(station As Double) As Double
             Get
                 Dim index As Integer
                 Locate(station, 0, index)

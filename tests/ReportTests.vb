@@ -49,21 +49,32 @@ pvi 300 10"
         Assert.Contains(Row("1", "100.000 m", "1200.000 m", "1900.000 m", "240.000 m", "0.000 m", "V", "120°00'00.000""", "-"), html)
     End Sub
 
-    <Fact>
-    Public Sub CreateWithNothingCheckedAsksForAProfileFirst()
-        OpenDrawing()
-        Dim fileName As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    ''' <summary>Clicks Create and gives back the message box that it shows, closed, or Nothing.</summary>
+    Private Shared Function MessageOnCreate(form As ReportForm_DetailedGeometry) As Form
         Dim message As Form = Nothing
-        Using form As ReportForm_DetailedGeometry = ShowDialog(),
-              timer As Timer = WhenShown(Function(shown) TypeOf shown IsNot ReportForm_DetailedGeometry, Sub(shown)
+        Using timer As Timer = WhenShown(Function(shown) TypeOf shown IsNot ReportForm_DetailedGeometry, Sub(shown)
                                                                                                            message = shown
                                                                                                            shown.Close()
                                                                                                        End Sub)
-            form.TextBox_SaveReport.Text = fileName
             form.Button_CreateReport.PerformClick()
+        End Using
+        Return message
+    End Function
+
+    <Fact>
+    Public Sub CreateShowsAMessageWhenNothingIsCheckedOrTheReportCannotBeSaved()
+        OpenDrawing()
+        Dim fileName As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Using form As ReportForm_DetailedGeometry = ShowDialog()
+            form.TextBox_SaveReport.Text = fileName
+            Assert.NotNull(MessageOnCreate(form))
+            Assert.False(form.GroupBox_Progress.Enabled)
+            ' The save path lies in a folder that does not exist.
+            form.ListView_Profiles.Items(0).Checked = True
+            form.TextBox_SaveReport.Text = Path.Combine(fileName, "report.html")
+            Assert.NotNull(MessageOnCreate(form))
             Assert.False(form.GroupBox_Progress.Enabled)
         End Using
-        Assert.NotNull(message)
         Assert.False(File.Exists(fileName))
     End Sub
 

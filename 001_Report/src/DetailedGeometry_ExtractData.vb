@@ -220,7 +220,7 @@ Class DetailedGeometry_ExtractData
                 DetailedGeometry.Station = FormatDistSettings(stationValue)
                 DetailedGeometry.Easting = FormatCoordSettings(easting)
                 DetailedGeometry.Northing = FormatCoordSettings(northing)
-                DetailedGeometry.Elevation = FormatDistSettings(elevation)
+                DetailedGeometry.Elevation = FormatElevSettings(elevation)
                 ' Measured from the clamped start, not from the requested start. With a requested
                 ' start of 0 and an alignment starting at 100, station 150 reports 50.
                 DetailedGeometry.Distance = FormatDistSettings(stationValue - stationStart)
@@ -232,10 +232,10 @@ Class DetailedGeometry_ExtractData
                 DetailedGeometry.Reference = pair.Value.Value
 
                 ' Values above 99999999 print as "-" instead of a formatted number.
-                If (oAlign(stationValue) > 99999999.0) Then
+                If (oAlign.Radius(stationValue) > 99999999.0) Then
                     DetailedGeometry.Radius = "-"
                 Else
-                    DetailedGeometry.Radius = FormatDistSettings(oAlign(stationValue))
+                    DetailedGeometry.Radius = FormatDistSettings(oAlign.Radius(stationValue))
                 End If
                 m_oProfileDataDictionary.Add(stationValue, DetailedGeometry)
                 nPoint = nPoint + 1

@@ -70,8 +70,8 @@ Friend Class ReportForm_DetailedGeometry
 
         ctlProgressBar.ProgressBegin(ctlProfileListView.WinListView.CheckedItems.Count)
         Dim oTempFileName As String
-        ' ProgressEnd and opening the file run only when writing and conversion both succeed; any
-        ' exception returns at once.
+        ' Opening the file runs only when writing and conversion both succeed; an exception ends the
+        ' progress, shows its message and returns.
         Try
             ' The HTML goes to a temp path first, then GenerateReportFileFromHTML writes it to
             ' SavePath in the chosen file type.
@@ -79,6 +79,8 @@ Friend Class ReportForm_DetailedGeometry
             WriteHtmlReport(oTempFileName)
             ReportConverter.GenerateReportFileFromHTML(oTempFileName, ctlSavePath.SavePath, ctlSavePath.ReportFileType)
         Catch oEx As Exception
+            ctlProgressBar.ProgressEnd()
+            ReportUtilities.ACADMsgBox(oEx.Message, Nothing)
             Exit Sub
         End Try
         ctlProgressBar.ProgressEnd()
@@ -110,11 +112,12 @@ Friend Class ReportForm_DetailedGeometry
         'Output profiles
         For Each oItem As ListViewItem In ctlProfileListView.WinListView.CheckedItems
             oProfile = oItem.Tag
-            ' An exception in one profile skips only that profile, so the rest still appear in the
-            ' report.
+            ' An exception in one profile skips only that profile, with its message under the
+            ' profile's name, so the rest still appear in the report.
             Try
                 AppendReport(oProfile, ctlProfileListView.StartRawStation(oItem), ctlProfileListView.EndRawStation(oItem), oReportWriter)
             Catch oEx As Exception
+                ReportUtilities.ACADMsgBox(oEx.Message, oProfile.Name)
             End Try
 
             ' This steps once per checked item, failed or not, so the bar reaches the count given
