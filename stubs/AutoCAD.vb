@@ -59,9 +59,8 @@ End Namespace
 
 Namespace Autodesk.AutoCAD.ApplicationServices
 
-    ''' <summary>An open drawing: its database, its Land document, its editor and its queue of command strings.</summary>
+    ''' <summary>An open drawing: its database, its Land document and its queue of command strings.</summary>
     Public Class Document
-        Public ReadOnly Property Editor As New EditorInput.Editor
         Public ReadOnly Property Database As DatabaseServices.Database
         Public ReadOnly Property AcadDocument As Object
         Friend ReadOnly Pending As New Queue(Of String)

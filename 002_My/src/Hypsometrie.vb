@@ -14,7 +14,6 @@ Public Class Hypsometrie
 
     <CommandMethod("displayForm")> Public Sub displayForm()
 
-        Dim myDouble As Double = 0
         ReportForm_DetailedGeometry.Run()
 
     End Sub
@@ -123,7 +122,6 @@ Public Class Hypsometrie
 
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim ed As Editor = doc.Editor
         Dim regLocation As String = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories")
         Dim remoteKey As String = "DataDir"
         Dim mainPath As String = "-"
