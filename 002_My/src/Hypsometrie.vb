@@ -27,21 +27,21 @@ Public Class Hypsometrie
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim regLocation As String = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories")
-        Dim remoteKey As String = "DataDir"
+        Dim valueName As String = "DataDir"
         Dim mainPath As String = "-"
         Dim str As Object = False
 
         ' GetValue gives Nothing for a missing key and String.Empty for a missing value; the <>
         ' Nothing test is false for both, so an empty DataDir also falls through.
-        str = Registry.GetValue(regLocation, remoteKey, String.Empty)
+        str = Registry.GetValue(regLocation, valueName, String.Empty)
         If str <> Nothing Then
-            mainPath = Registry.GetValue(regLocation, remoteKey, String.Empty).ToString
+            mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
         Else
             ' The Czech key (405) is tried first, then the English one (409).
             regLocation = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:409\AEC\Directories")
-            str = Registry.GetValue(regLocation, remoteKey, String.Empty)
+            str = Registry.GetValue(regLocation, valueName, String.Empty)
             If str <> Nothing Then
-                mainPath = Registry.GetValue(regLocation, remoteKey, String.Empty).ToString
+                mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
             Else
                 MessageBox.Show("Report is only for Czech or English version of CIVIL 3D 2014. If you are using another language version, you can load file 'Hypsometrie.LSP' from directory 'C:\ProgramData\Autodesk\C3D 2013\LANG\Data\Reports\Net\' (LANG is language version) and run command 'ExportElevations'.")
                 regLocation = "-" 'because checking in if statement
@@ -80,18 +80,18 @@ Public Class Hypsometrie
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim regLocation As String = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories")
-        Dim remoteKey As String = "DataDir"
+        Dim valueName As String = "DataDir"
         Dim mainPath As String = "-"
         Dim str As Object = False
 
-        str = Registry.GetValue(regLocation, remoteKey, String.Empty)
+        str = Registry.GetValue(regLocation, valueName, String.Empty)
         If str <> Nothing Then
-            mainPath = Registry.GetValue(regLocation, remoteKey, String.Empty).ToString
+            mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
         Else
             regLocation = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:409\AEC\Directories")
-            str = Registry.GetValue(regLocation, remoteKey, String.Empty)
+            str = Registry.GetValue(regLocation, valueName, String.Empty)
             If str <> Nothing Then
-                mainPath = Registry.GetValue(regLocation, remoteKey, String.Empty).ToString
+                mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
             Else
                 MessageBox.Show("Report is only for Czech or English version of CIVIL 3D 2014. If you are using another language version, you can load file 'Hypsometrie.LSP' from directory 'C:\ProgramData\Autodesk\C3D 2013\LANG\Data\Reports\Net\' (LANG is language version) and run command 'ImportElevations'")
                 regLocation = "-" 'because checking in if statement
@@ -123,18 +123,18 @@ Public Class Hypsometrie
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
         Dim regLocation As String = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories")
-        Dim remoteKey As String = "DataDir"
+        Dim valueName As String = "DataDir"
         Dim mainPath As String = "-"
         Dim str As Object = False
 
-        str = Registry.GetValue(regLocation, remoteKey, String.Empty)
+        str = Registry.GetValue(regLocation, valueName, String.Empty)
         If str <> Nothing Then
-            mainPath = Registry.GetValue(regLocation, remoteKey, String.Empty).ToString
+            mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
         Else
             regLocation = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:409\AEC\Directories")
-            str = Registry.GetValue(regLocation, remoteKey, String.Empty)
+            str = Registry.GetValue(regLocation, valueName, String.Empty)
             If str <> Nothing Then
-                mainPath = Registry.GetValue(regLocation, remoteKey, String.Empty).ToString
+                mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
             Else
                 MessageBox.Show("Report is only for Czech or English version of CIVIL 3D 2014. If you are using another language version, you can load file 'Popis.LSP' from directory 'C:\ProgramData\Autodesk\C3D 2013\LANG\Data\Reports\Net\' (LANG is language version) and run command 'AFKoord'")
                 regLocation = "-" 'because checking in if statement
