@@ -26,7 +26,7 @@ Public Class Hypsometrie
 
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim regLocation As String = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories")
+        Dim regLocation As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories"
         Dim valueName As String = "DataDir"
         Dim mainPath As String = "-"
         Dim str As Object = False
@@ -38,7 +38,7 @@ Public Class Hypsometrie
             mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
         Else
             ' The Czech key (405) is tried first, then the English one (409).
-            regLocation = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:409\AEC\Directories")
+            regLocation = "HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:409\AEC\Directories"
             str = Registry.GetValue(regLocation, valueName, String.Empty)
             If str <> Nothing Then
                 mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
@@ -54,10 +54,10 @@ Public Class Hypsometrie
             ' DataDir must end with a backslash, since the relative path is appended with no
             ' separator.
             val += "Reports\Net\Hypsometrie.lsp"
-            val = ControlChars.Quote + val + (ControlChars.Quote)
+            val = ControlChars.Quote + val + ControlChars.Quote
 
             ' The trailing space submits the expression like Enter.
-            val = ("(load " + val) + ") "
+            val = "(load " + val + ") "
 
             ' LISP reads a backslash in a string as an escape, so it becomes a forward slash.
             ' Example: C:\Data\ gives (load "C:/Data/Reports/Net/Hypsometrie.lsp") .
@@ -79,7 +79,7 @@ Public Class Hypsometrie
 
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim regLocation As String = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories")
+        Dim regLocation As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories"
         Dim valueName As String = "DataDir"
         Dim mainPath As String = "-"
         Dim str As Object = False
@@ -88,7 +88,7 @@ Public Class Hypsometrie
         If str <> Nothing Then
             mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
         Else
-            regLocation = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:409\AEC\Directories")
+            regLocation = "HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:409\AEC\Directories"
             str = Registry.GetValue(regLocation, valueName, String.Empty)
             If str <> Nothing Then
                 mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
@@ -102,9 +102,9 @@ Public Class Hypsometrie
 
             Dim val As String = mainPath
             val += "Reports\Net\Hypsometrie.lsp"
-            val = ControlChars.Quote + val + (ControlChars.Quote)
+            val = ControlChars.Quote + val + ControlChars.Quote
 
-            val = ("(load " + val) + ") "
+            val = "(load " + val + ") "
 
             val = Replace(val, "\", "/")
 
@@ -122,7 +122,7 @@ Public Class Hypsometrie
 
 
         Dim doc As Document = Application.DocumentManager.MdiActiveDocument
-        Dim regLocation As String = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories")
+        Dim regLocation As String = "HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:405\AEC\Directories"
         Dim valueName As String = "DataDir"
         Dim mainPath As String = "-"
         Dim str As Object = False
@@ -131,7 +131,7 @@ Public Class Hypsometrie
         If str <> Nothing Then
             mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
         Else
-            regLocation = ("HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:409\AEC\Directories")
+            regLocation = "HKEY_LOCAL_MACHINE\SOFTWARE\Autodesk\AutoCAD\R20.1\ACAD-F000:409\AEC\Directories"
             str = Registry.GetValue(regLocation, valueName, String.Empty)
             If str <> Nothing Then
                 mainPath = Registry.GetValue(regLocation, valueName, String.Empty).ToString
@@ -145,9 +145,9 @@ Public Class Hypsometrie
 
             Dim val As String = mainPath
             val += "Reports\Net\popis.lsp"
-            val = ControlChars.Quote + val + (ControlChars.Quote)
+            val = ControlChars.Quote + val + ControlChars.Quote
 
-            val = ("(load " + val) + ") "
+            val = "(load " + val + ") "
 
             val = Replace(val, "\", "/")
 
