@@ -130,10 +130,8 @@ Class DetailedGeometry_ExtractData
 
         Dim nPoint As Integer
 
-        Dim cAlignData As Object()
         Dim oAlign As AeccXLand.AeccAlignment
 
-        cAlignData = New Object(nLastIndex) {}
         nPoint = 1
         oAlign = oProfile.Alignment
 
