@@ -22,7 +22,7 @@ Partial Class ReportForm_DetailedGeometry
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ReportForm_DetailedGeometry))
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.GroupBox_Profiles = New System.Windows.Forms.GroupBox()
         Me.ListView_Profiles = New System.Windows.Forms.ListView()
         Me.GroupBox_Progress = New System.Windows.Forms.GroupBox()
         Me.ProgressBar_Creating = New System.Windows.Forms.ProgressBar()
@@ -38,22 +38,22 @@ Partial Class ReportForm_DetailedGeometry
         Me.TextBox_StartStation = New System.Windows.Forms.TextBox()
         Me.Label_SaveTo = New System.Windows.Forms.Label()
         Me.Label_EndStation = New System.Windows.Forms.Label()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.Label_StartStation = New System.Windows.Forms.Label()
         Me.GroupBox_ReportDesc = New System.Windows.Forms.GroupBox()
         Me.Label_ReportDesc = New System.Windows.Forms.Label()
-        Me.GroupBox1.SuspendLayout()
+        Me.GroupBox_Profiles.SuspendLayout()
         Me.GroupBox_Progress.SuspendLayout()
         Me.GroupBox_Settings.SuspendLayout()
         CType(Me.NumericUpDown_StationInc, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.GroupBox_ReportDesc.SuspendLayout()
         Me.SuspendLayout()
         '
-        'GroupBox1
+        'GroupBox_Profiles
         '
-        resources.ApplyResources(Me.GroupBox1, "GroupBox1")
-        Me.GroupBox1.Controls.Add(Me.ListView_Profiles)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.TabStop = False
+        resources.ApplyResources(Me.GroupBox_Profiles, "GroupBox_Profiles")
+        Me.GroupBox_Profiles.Controls.Add(Me.ListView_Profiles)
+        Me.GroupBox_Profiles.Name = "GroupBox_Profiles"
+        Me.GroupBox_Profiles.TabStop = False
         '
         'ListView_Profiles
         '
@@ -104,7 +104,7 @@ Partial Class ReportForm_DetailedGeometry
         Me.GroupBox_Settings.Controls.Add(Me.TextBox_StartStation)
         Me.GroupBox_Settings.Controls.Add(Me.Label_SaveTo)
         Me.GroupBox_Settings.Controls.Add(Me.Label_EndStation)
-        Me.GroupBox_Settings.Controls.Add(Me.Label2)
+        Me.GroupBox_Settings.Controls.Add(Me.Label_StartStation)
         Me.GroupBox_Settings.Name = "GroupBox_Settings"
         Me.GroupBox_Settings.TabStop = False
         '
@@ -150,10 +150,10 @@ Partial Class ReportForm_DetailedGeometry
         resources.ApplyResources(Me.Label_EndStation, "Label_EndStation")
         Me.Label_EndStation.Name = "Label_EndStation"
         '
-        'Label2
+        'Label_StartStation
         '
-        resources.ApplyResources(Me.Label2, "Label2")
-        Me.Label2.Name = "Label2"
+        resources.ApplyResources(Me.Label_StartStation, "Label_StartStation")
+        Me.Label_StartStation.Name = "Label_StartStation"
         '
         'GroupBox_ReportDesc
         '
@@ -172,7 +172,7 @@ Partial Class ReportForm_DetailedGeometry
         resources.ApplyResources(Me, "$this")
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.Button_Done
-        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.GroupBox_Profiles)
         Me.Controls.Add(Me.GroupBox_Progress)
         Me.Controls.Add(Me.Button_CreateReport)
         Me.Controls.Add(Me.Button_Help)
@@ -183,7 +183,7 @@ Partial Class ReportForm_DetailedGeometry
         Me.Name = "ReportForm_DetailedGeometry"
         Me.ShowIcon = False
         Me.ShowInTaskbar = False
-        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox_Profiles.ResumeLayout(False)
         Me.GroupBox_Progress.ResumeLayout(False)
         Me.GroupBox_Settings.ResumeLayout(False)
         Me.GroupBox_Settings.PerformLayout()
@@ -192,7 +192,7 @@ Partial Class ReportForm_DetailedGeometry
         Me.ResumeLayout(False)
 
     End Sub
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox_Profiles As System.Windows.Forms.GroupBox
     Friend WithEvents ListView_Profiles As System.Windows.Forms.ListView
     Friend WithEvents GroupBox_Progress As System.Windows.Forms.GroupBox
     Friend WithEvents ProgressBar_Creating As System.Windows.Forms.ProgressBar
@@ -206,7 +206,7 @@ Partial Class ReportForm_DetailedGeometry
     Friend WithEvents TextBox_StartStation As System.Windows.Forms.TextBox
     Friend WithEvents Label_SaveTo As System.Windows.Forms.Label
     Friend WithEvents Label_EndStation As System.Windows.Forms.Label
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label_StartStation As System.Windows.Forms.Label
     Friend WithEvents GroupBox_ReportDesc As System.Windows.Forms.GroupBox
     Friend WithEvents Label_ReportDesc As System.Windows.Forms.Label
     Friend WithEvents NumericUpDown_StationInc As System.Windows.Forms.NumericUpDown

@@ -226,7 +226,7 @@ Friend Class ReportForm_DetailedGeometry
 
     End Sub
 
-    Private Sub GroupBox1_Enter(sender As Object, e As EventArgs) Handles GroupBox1.Enter
+    Private Sub GroupBox_Profiles_Enter(sender As Object, e As EventArgs) Handles GroupBox_Profiles.Enter
 
     End Sub
 
